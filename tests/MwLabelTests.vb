@@ -1,0 +1,101 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+
+Public Class MwLabelTests
+
+  Private Shared Function Render(ByVal lbl As MwLabel) As Bitmap
+    Dim bmp As New Bitmap(lbl.Width, lbl.Height)
+    lbl.DrawToBitmap(bmp, New Rectangle(0, 0, lbl.Width, lbl.Height))
+    Return bmp
+  End Function
+
+  ' Middle column of the pixels that differ from BackColor.
+  Private Shared Function InkCenter(ByVal lbl As MwLabel) As Double
+    Dim bmp As Bitmap = Render(lbl)
+    Dim first As Integer = -1, last As Integer = -1
+    For x As Integer = 0 To bmp.Width - 1
+      For y As Integer = 0 To bmp.Height - 1
+        If bmp.GetPixel(x, y).ToArgb() <> lbl.BackColor.ToArgb() Then
+          If first < 0 Then first = x
+          last = x
+          Exit For
+        End If
+      Next
+    Next
+    Assert.True(first >= 0, "no text drawn")
+    Return (first + last) / 2
+  End Function
+
+  Private Shared Sub AssertPixel(ByVal bmp As Bitmap, ByVal x As Integer, ByVal y As Integer, ByVal expected As Color)
+    Assert.Equal(expected.ToArgb(), bmp.GetPixel(x, y).ToArgb())
+  End Sub
+
+  Private Shared Function NewLabel() As MwLabel
+    Dim lbl As New MwLabel()
+    lbl.Size = New Size(200, 24)
+    lbl.BackColor = Color.White
+    lbl.ForeColor = Color.Black
+    lbl.BorderColor = Color.Red
+    lbl.BorderShadowColor = Color.Blue
+    lbl.BorderSize = 2
+    Return lbl
+  End Function
+
+  <Fact>
+  Public Sub TextAlignDrawsAtLeftCenterAndRight()
+    Dim lbl As MwLabel = NewLabel()
+    lbl.Text = "Hello"
+    Dim left As Double = InkCenter(lbl)
+    lbl.TextAlign = ContentAlignment.TopCenter
+    Dim center As Double = InkCenter(lbl)
+    lbl.TextAlign = ContentAlignment.TopRight
+    Dim right As Double = InkCenter(lbl)
+
+    Assert.InRange(left, 0, 40)
+    Assert.InRange(center, 90, 110)
+    Assert.InRange(right, 160, 199)
+  End Sub
+
+  <Fact>
+  Public Sub FixedSingleDrawsRingInBorderColor()
+    Dim lbl As MwLabel = NewLabel()
+    lbl.BorderStyle = BorderStyle.FixedSingle
+    Dim bmp As Bitmap = Render(lbl)
+    AssertPixel(bmp, 0, 0, Color.Red)
+    AssertPixel(bmp, 1, 12, Color.Red)
+    AssertPixel(bmp, 198, 22, Color.Red)
+    AssertPixel(bmp, 100, 23, Color.Red)
+    AssertPixel(bmp, 2, 2, Color.White)
+    AssertPixel(bmp, 197, 21, Color.White)
+  End Sub
+
+  <Fact>
+  Public Sub Fixed3DDrawsBorderAndShadowEdges()
+    Dim lbl As MwLabel = NewLabel()
+    lbl.BorderStyle = BorderStyle.Fixed3D
+    Dim bmp As Bitmap = Render(lbl)
+    AssertPixel(bmp, 100, 1, Color.Red)
+    AssertPixel(bmp, 1, 12, Color.Red)
+    AssertPixel(bmp, 100, 22, Color.Blue)
+    AssertPixel(bmp, 198, 12, Color.Blue)
+    AssertPixel(bmp, 100, 2, Color.White)
+    AssertPixel(bmp, 197, 12, Color.White)
+  End Sub
+
+  <Fact>
+  Public Sub AutoSizeFitsTextAndBorder()
+    Dim lbl As MwLabel = NewLabel()
+    lbl.Text = "Hello"
+    lbl.BorderStyle = BorderStyle.FixedSingle
+    lbl.AutoSize = True
+    Dim sz As SizeF = lbl.CreateGraphics().MeasureString("Hello", lbl.Font)
+    Assert.Equal(CInt(sz.Width + 4 + 8), lbl.Width)
+    Assert.Equal(CInt(sz.Height + 4 + 4), lbl.Height)
+
+    Dim shortWidth As Integer = lbl.Width
+    lbl.Text = "Hello World"
+    Assert.True(lbl.Width > shortWidth)
+  End Sub
+
+End Class
