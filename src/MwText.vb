@@ -113,7 +113,7 @@ Public Class MwLabel
     brush.Dispose()
   End Sub
 
-  Protected Sub OnResize(ByVal e As System.Windows.Forms.PaintEventArgs)
+  Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
     '** Autosize: Do not allow resizing from the face of the control
     If m_AutoSize Then
       SizeControl()

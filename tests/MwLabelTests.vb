@@ -98,4 +98,19 @@ Public Class MwLabelTests
     Assert.True(lbl.Width > shortWidth)
   End Sub
 
+  <Fact>
+  Public Sub AutoSizeKeepsTextSizeWhenResized()
+    Dim lbl As MwLabel = NewLabel()
+    lbl.Text = "Hello World"
+    lbl.AutoSize = True
+    Dim fitted As Size = lbl.Size
+    lbl.Width = 400
+    lbl.Height = 100
+    Assert.Equal(fitted, lbl.Size)
+
+    lbl.AutoSize = False
+    lbl.Width = 400
+    Assert.Equal(400, lbl.Width)
+  End Sub
+
 End Class
