@@ -59,6 +59,7 @@ Public Class MwLabel
       SizeControl()
     End If
     Invalidate()
+    MyBase.OnTextChanged(e)
   End Sub
 
   '** For text alignment
@@ -99,14 +100,20 @@ Public Class MwLabel
 
     brush = New SolidBrush(ForeColor)
 
-    ' Only the three Top alignments draw anything. Any other ContentAlignment value leaves the
-    ' label with no text.
+    ' Middle and bottom alignments move the text down within the text area.
     Select Case m_TextAlign
-      Case Drawing.ContentAlignment.TopLeft
+      Case Drawing.ContentAlignment.MiddleLeft, Drawing.ContentAlignment.MiddleCenter, Drawing.ContentAlignment.MiddleRight
+        rectRun.Y += (rectRun.Height - GetLabelSize(g, Text, Me.Font).Height) / 2
+      Case Drawing.ContentAlignment.BottomLeft, Drawing.ContentAlignment.BottomCenter, Drawing.ContentAlignment.BottomRight
+        rectRun.Y += rectRun.Height - GetLabelSize(g, Text, Me.Font).Height
+    End Select
+
+    Select Case m_TextAlign
+      Case Drawing.ContentAlignment.TopLeft, Drawing.ContentAlignment.MiddleLeft, Drawing.ContentAlignment.BottomLeft
         DrawStringLeft(g, brush, rectRun, Text, Me.Font)
-      Case Drawing.ContentAlignment.TopCenter
+      Case Drawing.ContentAlignment.TopCenter, Drawing.ContentAlignment.MiddleCenter, Drawing.ContentAlignment.BottomCenter
         DrawStringCenter(g, brush, rectRun, Text, Me.Font)
-      Case Drawing.ContentAlignment.TopRight
+      Case Drawing.ContentAlignment.TopRight, Drawing.ContentAlignment.MiddleRight, Drawing.ContentAlignment.BottomRight
         DrawStringRight(g, brush, rectRun, Text, Me.Font)
     End Select
 

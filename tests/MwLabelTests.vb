@@ -10,21 +10,19 @@ Public Class MwLabelTests
     Return bmp
   End Function
 
-  ' Middle column of the pixels that differ from BackColor.
-  Private Shared Function InkCenter(ByVal lbl As MwLabel) As Double
+  ' Middle of the box around the pixels that differ from BackColor.
+  Private Shared Function InkCenter(ByVal lbl As MwLabel) As PointF
     Dim bmp As Bitmap = Render(lbl)
-    Dim first As Integer = -1, last As Integer = -1
+    Dim box As Rectangle = Rectangle.Empty
     For x As Integer = 0 To bmp.Width - 1
       For y As Integer = 0 To bmp.Height - 1
         If bmp.GetPixel(x, y).ToArgb() <> lbl.BackColor.ToArgb() Then
-          If first < 0 Then first = x
-          last = x
-          Exit For
+          box = If(box.IsEmpty, New Rectangle(x, y, 1, 1), Rectangle.Union(box, New Rectangle(x, y, 1, 1)))
         End If
       Next
     Next
-    Assert.True(first >= 0, "no text drawn")
-    Return (first + last) / 2
+    Assert.False(box.IsEmpty, "no text drawn")
+    Return New PointF(box.X + box.Width / 2.0F, box.Y + box.Height / 2.0F)
   End Function
 
   Private Shared Sub AssertPixel(ByVal bmp As Bitmap, ByVal x As Integer, ByVal y As Integer, ByVal expected As Color)
@@ -45,16 +43,29 @@ Public Class MwLabelTests
   <Fact>
   Public Sub TextAlignDrawsAtLeftCenterAndRight()
     Dim lbl As MwLabel = NewLabel()
+    Dim changes As Integer = 0
+    AddHandler lbl.TextChanged, Sub(sender, e) changes += 1
     lbl.Text = "Hello"
-    Dim left As Double = InkCenter(lbl)
+    Assert.Equal(1, changes)
+    Dim left As Single = InkCenter(lbl).X
     lbl.TextAlign = ContentAlignment.TopCenter
-    Dim center As Double = InkCenter(lbl)
+    Dim center As Single = InkCenter(lbl).X
     lbl.TextAlign = ContentAlignment.TopRight
-    Dim right As Double = InkCenter(lbl)
+    Dim right As Single = InkCenter(lbl).X
 
     Assert.InRange(left, 0, 40)
     Assert.InRange(center, 90, 110)
     Assert.InRange(right, 160, 199)
+
+    lbl.Height = 60
+    lbl.TextAlign = ContentAlignment.MiddleCenter
+    Dim middle As PointF = InkCenter(lbl)
+    Assert.InRange(middle.X, 90, 110)
+    Assert.InRange(middle.Y, 25, 35)
+    lbl.TextAlign = ContentAlignment.BottomRight
+    Dim bottom As PointF = InkCenter(lbl)
+    Assert.InRange(bottom.X, 160, 199)
+    Assert.InRange(bottom.Y, 45, 59)
   End Sub
 
   <Fact>
