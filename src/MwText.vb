@@ -72,6 +72,7 @@ Public Class MwLabel
     If m_BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle Then
       brush = New SolidBrush(m_BorderColor)
       g.FillRectangle(brush, rect)
+      brush.Dispose()
       ' Shrinks the area by BorderSize on every side, so the background fill below leaves a ring
       ' in BorderColor. A 100x20 client area with size 1 becomes 98x18 at (1,1).
       rect.Inflate(CInt(-m_BorderSize), CInt(-m_BorderSize))
@@ -80,6 +81,7 @@ Public Class MwLabel
     '** Background for the control and drawn text
     brush = New SolidBrush(BackColor)
     g.FillRectangle(brush, rect)
+    brush.Dispose()
 
     '** Do space for 3D border
     Dim rectRun As Rectangle = New Rectangle(rect.X + 2, rect.Y + 2, rect.Width - 2, rect.Height - 2)
@@ -90,10 +92,12 @@ Public Class MwLabel
       brush = New SolidBrush(m_BorderColor)
       g.FillRectangle(brush, rect.Left, rect.Top, rect.Right, rect.Top + m_BorderSize)
       g.FillRectangle(brush, rect.Left, rect.Top, rect.Left + m_BorderSize, rect.Bottom)
+      brush.Dispose()
 
       brush = New SolidBrush(m_BorderShadowColor)
       g.FillRectangle(brush, rect.Left, rect.Bottom - m_BorderSize, rect.Right, rect.Bottom)
       g.FillRectangle(brush, rect.Right - m_BorderSize, rect.Top + m_BorderSize, rect.Right, rect.Bottom)
+      brush.Dispose()
       ' Moves the text in by BorderSize on each side so it does not overlap the 3D edges.
       rectRun.Inflate(CInt(-m_BorderSize), CInt(-m_BorderSize))
     End If
@@ -118,6 +122,7 @@ Public Class MwLabel
     End Select
 
     brush.Dispose()
+    MyBase.OnPaint(e)
   End Sub
 
   Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
@@ -249,6 +254,7 @@ Public Class MwLabel
     ' ***************************************************************
     Dim g As Graphics = CreateGraphics()
     Dim sz As SizeF = GetLabelSize(g, Text, Font)
+    g.Dispose()
 
     '** Add in border size
     If m_BorderStyle <> System.Windows.Forms.BorderStyle.None Then
