@@ -75,7 +75,7 @@ Public Class MwLabel
       brush.Dispose()
       ' Shrinks the area by BorderSize on every side, so the background fill below leaves a ring
       ' in BorderColor. A 100x20 client area with size 1 becomes 98x18 at (1,1).
-      rect.Inflate(CInt(-m_BorderSize), CInt(-m_BorderSize))
+      rect.Inflate(-m_BorderSize, -m_BorderSize)
     End If
 
     '** Background for the control and drawn text
@@ -99,7 +99,7 @@ Public Class MwLabel
       g.FillRectangle(brush, rect.Right - m_BorderSize, rect.Top + m_BorderSize, rect.Right, rect.Bottom)
       brush.Dispose()
       ' Moves the text in by BorderSize on each side so it does not overlap the 3D edges.
-      rectRun.Inflate(CInt(-m_BorderSize), CInt(-m_BorderSize))
+      rectRun.Inflate(-m_BorderSize, -m_BorderSize)
     End If
 
     brush = New SolidBrush(ForeColor)
