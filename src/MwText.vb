@@ -64,7 +64,7 @@ Public Class MwLabel
 
   '** For text alignment
   Protected Overloads Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-    Dim rect As New Rectangle(ClientRectangle.Left, ClientRectangle.Top, ClientRectangle.Width, ClientRectangle.Height)
+    Dim rect As Rectangle = ClientRectangle
     Dim g As Graphics = e.Graphics
     Dim brush As SolidBrush
 
@@ -271,11 +271,9 @@ Public Class MwLabel
 
   Protected Function GetLabelSize(ByVal g As Graphics, ByVal str As String, ByVal font As Font) As SizeF
     '********************************************************************************
-    '* Purpose: Returns label table size
+    '* Purpose: Returns the size of str drawn in font
     '********************************************************************************
-    Dim sz As SizeF = g.MeasureString(str, font)
-
-    Return sz
+    Return g.MeasureString(str, font)
   End Function
 
   '************************************************************************
